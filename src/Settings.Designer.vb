@@ -1,0 +1,46 @@
+Option Strict On
+Option Explicit On
+
+
+<Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+Friend NotInheritable Class Settings
+    Inherits Global.System.Configuration.ApplicationSettingsBase
+
+    Private Shared addedHandler As Boolean
+
+    Private Shared defaultInstance As Settings = New Settings
+
+#Region "My.Settings Auto-Save Functionality"
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+    Private Shared Sub AutoSaveSettings(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs)
+        If My.Application.SaveMySettingsOnExit Then
+            My.Settings.Save()
+        End If
+    End Sub
+#End Region
+
+    Public Shared ReadOnly Property [Default]() As Settings
+        Get
+            If Not addedHandler Then
+                AddHandler My.Application.Shutdown, AddressOf AutoSaveSettings
+                addedHandler = True
+            End If
+            Return defaultInstance
+        End Get
+    End Property
+End Class
+
+Namespace My
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+        Friend ReadOnly Property Settings() As Global.InitWebSale.Settings
+            Get
+                Return Global.InitWebSale.Settings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
