@@ -24,6 +24,9 @@ Partial Class FormMain
         Me.Button2 = New System.Windows.Forms.Button
         Me.Label2 = New System.Windows.Forms.Label
         Me.txtDataSourceName = New System.Windows.Forms.TextBox
+        Me.Button4 = New System.Windows.Forms.Button
+        Me.Label3 = New System.Windows.Forms.Label
+        Me.txtDataSourceViewName = New System.Windows.Forms.TextBox
         Me.Button3 = New System.Windows.Forms.Button
         Me.Button5 = New System.Windows.Forms.Button
         Me.Button6 = New System.Windows.Forms.Button
@@ -85,6 +88,31 @@ Partial Class FormMain
         Me.txtDataSourceName.TabIndex = 6
         Me.txtDataSourceName.Text = "webSaleSource"
         '
+        'Button4
+        '
+        Me.Button4.Location = New System.Drawing.Point(15, 77)
+        Me.Button4.Name = "Button4"
+        Me.Button4.Size = New System.Drawing.Size(205, 23)
+        Me.Button4.TabIndex = 8
+        Me.Button4.Text = "Definiere Data Source View"
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Location = New System.Drawing.Point(226, 82)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(93, 13)
+        Me.Label3.TabIndex = 9
+        Me.Label3.Text = "Data-Source-View:"
+        '
+        'txtDataSourceViewName
+        '
+        Me.txtDataSourceViewName.Location = New System.Drawing.Point(332, 75)
+        Me.txtDataSourceViewName.Name = "txtDataSourceViewName"
+        Me.txtDataSourceViewName.Size = New System.Drawing.Size(139, 20)
+        Me.txtDataSourceViewName.TabIndex = 10
+        Me.txtDataSourceViewName.Text = "webSaleView"
+        '
         'Button3
         '
         Me.Button3.Location = New System.Drawing.Point(15, 19)
@@ -127,9 +155,12 @@ Partial Class FormMain
         Me.GroupBox2.Controls.Add(Me.Button2)
         Me.GroupBox2.Controls.Add(Me.txtDataSourceName)
         Me.GroupBox2.Controls.Add(Me.Label2)
+        Me.GroupBox2.Controls.Add(Me.Button4)
+        Me.GroupBox2.Controls.Add(Me.Label3)
+        Me.GroupBox2.Controls.Add(Me.txtDataSourceViewName)
         Me.GroupBox2.Location = New System.Drawing.Point(6, 76)
         Me.GroupBox2.Name = "GroupBox2"
-        Me.GroupBox2.Size = New System.Drawing.Size(487, 84)
+        Me.GroupBox2.Size = New System.Drawing.Size(487, 113)
         Me.GroupBox2.TabIndex = 14
         Me.GroupBox2.TabStop = False
         Me.GroupBox2.Text = "Analyse Server: AMO"
@@ -138,7 +169,7 @@ Partial Class FormMain
         '
         Me.GroupBox3.Controls.Add(Me.Button5)
         Me.GroupBox3.Controls.Add(Me.Button6)
-        Me.GroupBox3.Location = New System.Drawing.Point(6, 166)
+        Me.GroupBox3.Location = New System.Drawing.Point(6, 195)
         Me.GroupBox3.Name = "GroupBox3"
         Me.GroupBox3.Size = New System.Drawing.Size(487, 88)
         Me.GroupBox3.TabIndex = 15
@@ -149,7 +180,7 @@ Partial Class FormMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(502, 271)
+        Me.ClientSize = New System.Drawing.Size(502, 300)
         Me.Controls.Add(Me.GroupBox3)
         Me.Controls.Add(Me.GroupBox2)
         Me.Controls.Add(Me.GroupBox1)
@@ -169,6 +200,9 @@ Partial Class FormMain
     Friend WithEvents Button2 As System.Windows.Forms.Button
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents txtDataSourceName As System.Windows.Forms.TextBox
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txtDataSourceViewName As System.Windows.Forms.TextBox
     Friend WithEvents Button3 As System.Windows.Forms.Button
     Friend WithEvents Button5 As System.Windows.Forms.Button
     Friend WithEvents Button6 As System.Windows.Forms.Button

@@ -180,6 +180,11 @@ Public Class FormMain
         MsgBox("View vSale wurde erfolgreich erzeugt!")
     End Sub
 
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        mDataSourceView = createDataSourceView(mDatabase, mDataSource, txtDataSourceViewName.Text)
+        MsgBox("Data Source View hinzugefügt")
+    End Sub
+
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         createMiningModel()
         MsgBox("Mining Model wurde erfolgreich erzeugt!")
