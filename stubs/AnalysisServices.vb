@@ -1,6 +1,6 @@
 ' Stand-in for AMO (Microsoft.AnalysisServices) talking to an Analysis Services server on this
-' machine. The server's databases are files in InitWebSale.StandIn.DataFolder: <database>/database.xml
-' holds a database with its data sources and data source views, <database>/<model>.model.xml
+' machine. The server's databases are files in StandIn.DataFolder: <database>/database.xml holds
+' a database with its data sources and data source views, <database>/<model>.model.xml
 ' a mining model (see AdomdClient.vb). Only the members that the program calls, and those that
 ' the ADOMD.NET stand-in shares.
 Namespace Global.Microsoft.AnalysisServices
@@ -49,12 +49,16 @@ Namespace Global.Microsoft.AnalysisServices
         End Sub
 
         Public Function ContainsName(ByVal aName As String) As Boolean
-            Return Me.Any(Function(aItem) String.Equals(aItem.Name, aName, StringComparison.OrdinalIgnoreCase))
+            Return Find(aName) IsNot Nothing
         End Function
 
         Public Function GetByName(ByVal aName As String) As T
             If Not ContainsName(aName) Then Throw New ArgumentException("The object " + aName + " does not exist.")
-            Return Me.First(Function(aItem) String.Equals(aItem.Name, aName, StringComparison.OrdinalIgnoreCase))
+            Return Find(aName)
+        End Function
+
+        Private Function Find(ByVal aName As String) As T
+            Return Me.FirstOrDefault(Function(aItem) String.Equals(aItem.Name, aName, StringComparison.OrdinalIgnoreCase))
         End Function
 
         Protected Overrides Sub InsertItem(ByVal aIndex As Integer, ByVal aItem As T)
