@@ -13,9 +13,7 @@ Namespace Global.Microsoft.AnalysisServices.AdomdClient
         End Sub
 
         Public Sub Open()
-            Dim lBuilder As New DbConnectionStringBuilder With {.ConnectionString = mConnectionString}
-            InitWebSale.StandIn.CheckThisMachine(CStr(lBuilder("Data Source")))
-            Catalog = Database.Load(CStr(lBuilder("Catalog")))
+            Catalog = Database.Load(CStr(InitWebSale.StandIn.ParseConnectionString(mConnectionString)("Catalog")))
         End Sub
 
         Public Sub Close()

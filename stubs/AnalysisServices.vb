@@ -95,12 +95,13 @@ Namespace Global.Microsoft.AnalysisServices
         End Sub
 
         Friend Shared Function Load(ByVal aName As String) As Database
-            If Not File.Exists(Path.Combine(FolderOf(aName), "database.xml")) Then
+            Dim lFile As String = Path.Combine(FolderOf(aName), "database.xml")
+            If Not File.Exists(lFile) Then
                 Throw New InvalidOperationException("The database " + aName + " does not exist on the server.")
             End If
-            Dim lDatabase As Database = Read(Of Database)(Path.Combine(FolderOf(aName), "database.xml"))
-            For Each lFile As String In Directory.GetFiles(FolderOf(aName), "*.model.xml")
-                lDatabase.MiningModels.Add(Read(Of MiningModel)(lFile))
+            Dim lDatabase As Database = Read(Of Database)(lFile)
+            For Each lModelFile As String In Directory.GetFiles(FolderOf(aName), "*.model.xml")
+                lDatabase.MiningModels.Add(Read(Of MiningModel)(lModelFile))
             Next
             Return lDatabase
         End Function

@@ -1,14 +1,13 @@
 ' Stand-in for System.Data.OleDb reaching SQL Server with the AdventureWorksDW warehouse (Mono's
 ' OleDb is not implemented). It hands on to SQLite through Mono.Data.Sqlite: Initial Catalog
-' names a SQLite file in InitWebSale.StandIn.DataFolder, and a new catalog gets the warehouse from
+' names a SQLite file in StandIn.DataFolder, and a new catalog gets the warehouse from
 ' AdventureWorksDW.sql. Only the members that the program calls.
 Namespace Global.System.Data.OleDb
     Public Class OleDbConnection
         Friend ReadOnly Sqlite As SqliteConnection
 
         Public Sub New(ByVal aConnectionString As String)
-            Dim lBuilder As New DbConnectionStringBuilder With {.ConnectionString = aConnectionString}
-            InitWebSale.StandIn.CheckThisMachine(CStr(lBuilder("Data Source")))
+            Dim lBuilder As DbConnectionStringBuilder = InitWebSale.StandIn.ParseConnectionString(aConnectionString)
             Dim lFile As String = Path.Combine(InitWebSale.StandIn.DataFolder, CStr(lBuilder("Initial Catalog")) + ".sqlite")
             Dim lNew As Boolean = Not File.Exists(lFile)
             Directory.CreateDirectory(InitWebSale.StandIn.DataFolder)
