@@ -65,6 +65,7 @@ Partial Class FormMain
         '
         'Button2
         '
+        Me.Button2.Enabled = False
         Me.Button2.Location = New System.Drawing.Point(15, 48)
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(205, 23)
@@ -90,6 +91,7 @@ Partial Class FormMain
         '
         'Button4
         '
+        Me.Button4.Enabled = False
         Me.Button4.Location = New System.Drawing.Point(15, 77)
         Me.Button4.Name = "Button4"
         Me.Button4.Size = New System.Drawing.Size(205, 23)

@@ -89,8 +89,11 @@ Public Class FormMain
               "ON FactInternetSales.ProductKey = DimProduct.ProductKey"
             .Connection = New OleDbConnection(mConnectionString)
             .Connection.Open()
-            .ExecuteNonQuery()
-            .Connection.Close()
+            Try
+                .ExecuteNonQuery()
+            Finally
+                .Connection.Close()
+            End Try
         End With
     End Sub
 
@@ -137,8 +140,11 @@ Public Class FormMain
                 "( Customer  LONG   KEY,   " + _
                 "Products TABLE  PREDICT   " + _
                 "( Product TEXT KEY) ) USING Microsoft_Association_Rules")
-            .ExecuteNonQuery()
-            .Connection.Close()
+            Try
+                .ExecuteNonQuery()
+            Finally
+                .Connection.Close()
+            End Try
         End With
     End Sub
 
@@ -159,19 +165,24 @@ Public Class FormMain
             "APPEND ({OPENQUERY(webSaleSource,'select Customer, " + _
             "ProductName from vSale order by Customer,Product')} " + _
             "RELATE Customer TO Customer) as CustomerProducts"
-            .ExecuteNonQuery()
-            .Connection.Close()
+            Try
+                .ExecuteNonQuery()
+            Finally
+                .Connection.Close()
+            End Try
         End With
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         mDatabase = createDatabase(mServer, txtAnalysisDatenbank.Text)
+        Button2.Enabled = True
         MsgBox("Datenbank erzeugt bzw. vorhanden")
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        ' mDatabase is only set by Button1, so step 1 must run before this one.
+        ' mDatabase is only set by Button1, so this button is enabled once step 1 has run.
         mDataSource = defineDataSource(mDatabase, txtDataSourceName.Text)
+        Button4.Enabled = True
         MsgBox("DatenQuelle hinzugefügt")
     End Sub
 

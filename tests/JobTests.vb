@@ -65,11 +65,14 @@ Public Class JobTests
     End Sub
 
     <Fact> Public Sub DataSourceReadsTheWarehouse()
+        ' Step 2 needs the database of step 1, so a fresh session can't click it.
+        Assert.False(mForm.Controls.Find("Button2", True)(0).Enabled)
         Prepare("webSaleSource")
         Assert.Equal(Field(mForm, "mConnectionString"), Stored().DataSources.GetByName("webSaleSource").ConnectionString)
     End Sub
 
     <Fact> Public Sub DataSourceViewHoldsTheSchemaOfVSale()
+        Assert.False(mForm.Controls.Find("Button4", True)(0).Enabled)
         Dim lDatabase As Database = Prepare("webSaleSource")
         mForm.createDataSourceView(lDatabase, lDatabase.DataSources.GetByName("webSaleSource"), "webSaleView")
         Dim lView As DataSourceView = Stored().DataSourceViews.GetByName("webSaleView")
